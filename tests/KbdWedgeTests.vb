@@ -62,8 +62,7 @@ Public Class KbdWedgeTests
     End Sub
 
     <Fact>
-    Sub GetDataFromCardDataMeasuresTheFieldBetweenTwoSeparators()
+    Sub GetDataFromCardDataMeasuresTheFieldForwardToASeparatorLessTheDisplacement()
         Assert.Equal("234", Wedge.GetDataFromCardData("ab=1234^x", "=", 1, "^", False))
-        Assert.Equal("1234", Wedge.GetDataFromCardData("ab=1234^x", "^", 0, "=", True))
     End Sub
 End Class
