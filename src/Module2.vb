@@ -249,134 +249,134 @@ BadExit:
     Function CovertKeyCodeToAscii(ByVal keycode As Integer, ByVal shiftstate As Integer) As String
         Dim asciistr As String = ""
         Select Case keycode
-            Case &H30
+            Case Keys.D0
                 If shiftstate = 1 Then
                     asciistr = ")"
                 Else
                     asciistr = "0"
                 End If
-            Case &H31
+            Case Keys.D1
                 If shiftstate = 1 Then
                     asciistr = "!"
                 Else
                     asciistr = "1"
                 End If
-            Case &H32
+            Case Keys.D2
                 If shiftstate = 1 Then
                     asciistr = "@"
                 Else
                     asciistr = "2"
                 End If
-            Case &H33
+            Case Keys.D3
                 If shiftstate = 1 Then
                     asciistr = "#"
                 Else
                     asciistr = "3"
                 End If
-            Case &H34
+            Case Keys.D4
                 If shiftstate = 1 Then
                     asciistr = "$"
                 Else
                     asciistr = "4"
                 End If
-            Case &H35
+            Case Keys.D5
                 If shiftstate = 1 Then
                     asciistr = "%"
                 Else
                     asciistr = "5"
                 End If
-            Case &H36
+            Case Keys.D6
                 If shiftstate = 1 Then
                     asciistr = "^"
                 Else
                     asciistr = "6"
                 End If
-            Case &H37
+            Case Keys.D7
                 If shiftstate = 1 Then
                     asciistr = "&"
                 Else
                     asciistr = "7"
                 End If
-            Case &H38
+            Case Keys.D8
                 If shiftstate = 1 Then
                     asciistr = "*"
                 Else
                     asciistr = "8"
                 End If
-            Case &H39
+            Case Keys.D9
                 If shiftstate = 1 Then
                     asciistr = "("
                 Else
                     asciistr = "9"
                 End If
-            Case &H41 To &H5A 'letters
+            Case Keys.A To Keys.Z 'letters
                 ' Letters are always returned in upper case, whatever the shift state.
                 asciistr = Chr(keycode)
-            Case System.Windows.Forms.Keys.Enter
+            Case Keys.Enter
                 asciistr = vbCr
-            Case System.Windows.Forms.Keys.Space
+            Case Keys.Space
                 asciistr = " "
-            Case &HBA
+            Case Keys.OemSemicolon
                 If shiftstate = 1 Then
                     asciistr = ":"
                 Else
                     asciistr = ";"
                 End If
-            Case &HBB
+            Case Keys.Oemplus
                 If shiftstate = 1 Then
                     asciistr = "+"
                 Else
                     asciistr = "="
                 End If
-            Case &HBC
+            Case Keys.Oemcomma
                 If shiftstate = 1 Then
                     asciistr = "<"
                 Else
                     asciistr = ","
                 End If
-            Case &HBD
+            Case Keys.OemMinus
                 If shiftstate = 1 Then
                     asciistr = "_"
                 Else
                     asciistr = "-"
                 End If
-            Case &HBE
+            Case Keys.OemPeriod
                 If shiftstate = 1 Then
                     asciistr = ">"
                 Else
                     asciistr = "."
                 End If
-            Case &HBF
+            Case Keys.OemQuestion
                 If shiftstate = 1 Then
                     asciistr = "?"
                 Else
                     asciistr = "/"
                 End If
-            Case &HC0
+            Case Keys.Oemtilde
                 If shiftstate = 1 Then
                     asciistr = "~"
                 Else
                     asciistr = "`"
                 End If
-            Case &HDB
+            Case Keys.OemOpenBrackets
                 If shiftstate = 1 Then
                     asciistr = "{"
                 Else
                     asciistr = "["
                 End If
-            Case &HDC
+            Case Keys.OemPipe
                 If shiftstate = 1 Then
                     asciistr = "|"
                 Else
                     asciistr = "\"
                 End If
-            Case &HDD
+            Case Keys.OemCloseBrackets
                 If shiftstate = 1 Then
                     asciistr = "}"
                 Else
                     asciistr = "]"
                 End If
-            Case &HDE
+            Case Keys.OemQuotes
                 If shiftstate = 1 Then
                     asciistr = Chr(34)
                 Else
