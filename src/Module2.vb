@@ -104,8 +104,6 @@ BadExit:
 
         On Error GoTo BadExit
 
-        Dim TempStr As String = ""
-
         Dim CardType As String = Mid(Instring, InStr(Instring, "%") + 1, 1)
 
         Select Case CardType
@@ -118,7 +116,7 @@ BadExit:
                 ' negative and an empty string is returned.
                 Return Mid(Instring, InStr(Instring, "^") + 1, InStr(Instring, "/") - (InStr(Instring, "^") + 1))
             Case Else
-                Return TempStr
+                Return ""
         End Select
 
 BadExit:
