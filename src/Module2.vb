@@ -138,7 +138,7 @@ BadExit:
         Dim FieldList2() As Integer
         Dim FieldSepC As Integer
         Dim FieldSep2C As Integer
-        Dim TempStr As Integer
+        Dim FieldLength As Integer
 
         On Error GoTo BadExit
 
@@ -169,8 +169,8 @@ BadExit:
                 ' The length is the gap between the two separators. Example: "ab=1234^x" with
                 ' RefChar "^" (position 8) and NumDigits "=" (position 3) gives 8-3-1 = 4, so the
                 ' start is 4 and the result is "1234".
-                TempStr = FieldSepC - FieldSep2C - 1
-                NumDigits = CStr(TempStr)
+                FieldLength = FieldSepC - FieldSep2C - 1
+                NumDigits = CStr(FieldLength)
             End If
             ' Going back, Displacement moves the start further left. A start below 1 raises an
             ' error and returns an empty string.
@@ -179,10 +179,10 @@ BadExit:
             If Not IsNumeric(NumDigits) Then 'calculate length if it names a field seperator
                 ' Example: "ab=1234^x" with RefChar "=" and NumDigits "^" gives 8-3-1 = 4. Then
                 ' Displacement 1 leaves 3 characters starting at 5, which is "234".
-                TempStr = FieldSep2C - FieldSepC - 1
-                If TempStr > 0 Then 'if this is true then the field separator is found
-                    TempStr = TempStr - Displacement
-                    NumDigits = CStr(TempStr)
+                FieldLength = FieldSep2C - FieldSepC - 1
+                If FieldLength > 0 Then 'if this is true then the field separator is found
+                    FieldLength = FieldLength - Displacement
+                    NumDigits = CStr(FieldLength)
                 Else
                     'the NumDigits argument will be the default
                 End If
